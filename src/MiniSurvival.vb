@@ -741,7 +741,7 @@ Public Class MiniSurvival
         Native.Function.Call("PRINT_STRING_WITH_LITERAL_STRING_NOW", "STRING", sMsg, time, 1)
     End Sub
 
-    Private Sub keyDown(ByVal sender As Object, ByVal e As GTA.KeyEventArgs) Handles Me.KeyDown
+    Private Sub keyDown(ByVal sender As Object, ByVal e As GTA.KeyEventArgs) Handles MyBase.KeyDown
         Try
             ' Responds only to the configured key and only while no round is running.
             If e.KeyCode = modeKey AndAlso checkpoint1 = False Then
