@@ -745,12 +745,40 @@ Public Class MiniSurvival
         Try
             ' Responds only to the configured key and only while no round is running.
             If e.KeyCode = modeKey AndAlso checkpoint1 = False Then
-
+                ' One to eight enemies: the upper bound is exclusive.
+                missionRandom = GetRandom(1, 9)
+                SpawnEnemy(1, ped, veh, ped1_ok)
+                SpawnEnemy(2, ped2, veh2, ped2_ok)
+                SpawnEnemy(3, ped3, veh3, ped3_ok)
+                SpawnEnemy(4, ped4, veh4, ped4_ok)
+                SpawnEnemy(5, ped5, veh5, ped5_ok)
+                SpawnEnemy(6, ped6, veh6, ped6_ok)
+                SpawnEnemy(7, ped7, veh7, ped7_ok)
+                SpawnEnemy(8, ped8, veh8, ped8_ok)
+                missionTotalCount = missionRandom
+                missionTotalCount2 = 0
+                checkpoint1 = True
             End If
 
         Catch
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Makes enemy number n when the round has that many: its vehicle at tempPos, 80 units from the
+    ''' player so that it starts in the far branch of the tick, and the enemy at tempPos2 beside it,
+    ''' armed with a firearm id from 9 to 15 and the player's ammo.
+    ''' </summary>
+    Private Sub SpawnEnemy(ByVal n As Integer, ByRef enemy As Ped, ByRef enemyVeh As Vehicle, ByRef enemyOk As Boolean)
+        If n > missionRandom Then Exit Sub
+        tempPos = Player.Character.Position.Around(80)
+        enemyVeh = World.CreateVehicle(tempPos)
+        tempPos2 = tempPos.Around(3)
+        enemy = World.CreatePed(tempPos2)
+        weaponRandom = GetRandom(9, 16)
+        Native.Function.Call("GIVE_WEAPON_TO_CHAR", enemy, weaponRandom, 200, 1)
+        enemyOk = True
     End Sub
 
 End Class

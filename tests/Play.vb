@@ -13,10 +13,14 @@ Friend Module Play
         "[console] ms_police: Switch police mode.",
         "[console] ------------------------------")
 
+    Friend ReadOnly SettingsPath As String = IO.Path.ChangeExtension(GetType(MiniSurvival).Assembly.Location, ".ini")
+
     ''' <summary>
-    ''' Starts a fresh game with the script, in the given folder (by default the one with the sounds).
+    ''' Starts a fresh game with the script and these settings, in the given folder (by default the
+    ''' one with the sounds).
     ''' </summary>
-    Friend Function Start(Optional ByVal folder As String = Nothing) As String
+    Friend Function Start(Optional ByVal folder As String = Nothing, Optional ByVal settings As String = "") As String
+        IO.File.WriteAllText(SettingsPath, settings)
         Environment.CurrentDirectory = If(folder, AppDomain.CurrentDomain.BaseDirectory)
         Return Printed(Sub() Host.Start(GetType(MiniSurvival).Assembly.Location))
     End Function

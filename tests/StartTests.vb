@@ -2,13 +2,11 @@ Public Class StartTests
 
     <Fact>
     Public Sub StartPrintsHelpArmsPlayerAndWritesTheDefaultKey()
-        Dim ini As String = IO.Path.ChangeExtension(GetType(MiniSurvival).Assembly.Location, ".ini")
-        IO.File.WriteAllText(ini, "")
         Dim shown As String = Start() & Run("status")
         Assert.Contains(HelpLines, shown)
         Assert.Contains("weapon 9 with 200 ammo", shown)
         Assert.DoesNotContain("MISSING SOUND FILES", shown)
-        Assert.Equal({"[Button]", "SpawnEnemies=F5"}, IO.File.ReadAllLines(ini))
+        Assert.Equal({"[Button]", "SpawnEnemies=F5"}, IO.File.ReadAllLines(SettingsPath))
     End Sub
 
     <Fact>

@@ -203,6 +203,21 @@ Public Class Vehicle
 
 End Class
 
+Public NotInheritable Class World
+
+    ''' <summary>
+    ''' The ped joins the game's list, so ped 1 is the first one made after the player's.
+    ''' </summary>
+    Public Shared Function CreatePed(ByVal position As Vector3) As Ped
+        Return New Ped(position)
+    End Function
+
+    Public Shared Function CreateVehicle(ByVal position As Vector3) As Vehicle
+        Return New Vehicle(position)
+    End Function
+
+End Class
+
 Public Class Camera
 
     Public Property DrunkEffectIntensity As Single
@@ -240,6 +255,16 @@ Public Structure Vector3
             Return New Vector3(0, 0, 1)
         End Get
     End Property
+
+    Private Shared ReadOnly directions As New Random()
+
+    ''' <summary>
+    ''' A point at that distance on the ground around this one, in a random direction.
+    ''' </summary>
+    Public Function Around(ByVal distance As Single) As Vector3
+        Dim angle As Double = directions.NextDouble() * 2 * Math.PI
+        Return New Vector3(X + distance * CSng(Math.Cos(angle)), Y + distance * CSng(Math.Sin(angle)), Z)
+    End Function
 
     Public Function DistanceTo(ByVal other As Vector3) As Single
         Return CSng(Math.Sqrt((X - other.X) ^ 2 + (Y - other.Y) ^ 2 + (Z - other.Z) ^ 2))

@@ -54,7 +54,7 @@ Public Module Host
                                          ", wanted " & Game.Player.Wanted & ", weapon " & character.Weapon & " with " & character.Ammo & " ammo")
                 For i As Integer = 1 To Game.Peds.Count - 1
                     Dim p As Ped = Game.Peds(i)
-                    System.Console.WriteLine("ped " & i & ": exists " & Not p.Deleted & ", health " & p.Health & ", in vehicle " & p.isInVehicle &
+                    System.Console.WriteLine("ped " & i & ": exists " & (Not p.Deleted) & ", health " & p.Health & ", in vehicle " & p.isInVehicle &
                                              ", task " & p.CurrentTask & ", distance " & p.Position.DistanceTo(character.Position).ToString("0.00", Globalization.CultureInfo.InvariantCulture))
                 Next
             Case Else
