@@ -58,9 +58,10 @@ Public NotInheritable Class Game
             Next
             lastScreen = screen
         End If
-        If View() <> lastView Then
-            lastView = View()
-            System.Console.WriteLine("[camera] " & lastView)
+        Dim view As String = Game.View()
+        If view <> lastView Then
+            System.Console.WriteLine("[camera] " & view)
+            lastView = view
         End If
     End Sub
 
