@@ -621,7 +621,10 @@ Public Class MiniSurvival
             Try
                 checkpoint1 = False
                 enemyStatus = 3
-                failed1_sound.Play()
+                Try
+                    failed1_sound.Play()
+                Catch
+                End Try
                 ' Keeps the Game Over banner (status 3) on screen for 10 seconds before status 0
                 ' hides it.
                 Wait(10000)
@@ -664,18 +667,21 @@ Public Class MiniSurvival
             Dim cash As Integer
             ' The upper bound is exclusive, so this yields 1 to 4, one per completion sound.
             Dim sound As Integer = GetRandom(1, 5)
-            If sound = 1 Then
-                complete1_sound.Play()
-            End If
-            If sound = 2 Then
-                complete2_sound.Play()
-            End If
-            If sound = 3 Then
-                complete3_sound.Play()
-            End If
-            If sound = 4 Then
-                complete4_sound.Play()
-            End If
+            Try
+                If sound = 1 Then
+                    complete1_sound.Play()
+                End If
+                If sound = 2 Then
+                    complete2_sound.Play()
+                End If
+                If sound = 3 Then
+                    complete3_sound.Play()
+                End If
+                If sound = 4 Then
+                    complete4_sound.Play()
+                End If
+            Catch
+            End Try
             ' Per-enemy bonus is 1000 to 14999 on top of a 3000 base. Example: a roll of 2000 with
             ' 3 enemies gives 3000 + 6000 = 9000. It must be computed before missionTotalCount is
             ' reset below.

@@ -16,6 +16,11 @@ Friend Module Play
     Friend ReadOnly SettingsPath As String = IO.Path.ChangeExtension(GetType(MiniSurvival).Assembly.Location, ".ini")
 
     ''' <summary>
+    ''' A folder without the sounds.
+    ''' </summary>
+    Friend ReadOnly NoSounds As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "no-sounds")).FullName
+
+    ''' <summary>
     ''' Starts a fresh game with the script and these settings, in the given folder (by default the
     ''' one with the sounds).
     ''' </summary>

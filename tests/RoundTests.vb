@@ -89,6 +89,13 @@ Public Class RoundTests
                         "[screen] Enemy targets have been destroyed! (LawnGreen)", shown)
         Run("key F5")
         Assert.True(Enemies().Count > count)
+        ' Without the sounds, the round still pays, whichever sound it picks.
+        For attempt As Integer = 1 To 10
+            Start(NoSounds)
+            Run("key F5")
+            Run(Enumerable.Range(1, Enemies().Count).Select(Function(i) "health " & i & " 5").Concat({"tick"}).ToArray())
+            Assert.NotEqual(0, Game.Player.Money)
+        Next
     End Sub
 
     <Fact>
@@ -102,6 +109,10 @@ Public Class RoundTests
         Assert.Equal(0, Game.Player.Money)
         Run("key F5")
         Assert.True(Enemies().Count > count)
+        ' Without the sounds, the round still ends.
+        Start(NoSounds)
+        Run("key F5", "health 0 0", "tick")
+        Assert.All(Enemies(), Sub(enemy) Assert.True(enemy.Deleted))
     End Sub
 
 End Class

@@ -11,8 +11,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub StartWhereTheSoundsAreNotShowsTheError()
-        Dim elsewhere As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "no-sounds")).FullName
-        Assert.Contains("[message] ERROR 00090-M: MISSING SOUND FILES!", Start(elsewhere))
+        Assert.Contains("[message] ERROR 00090-M: MISSING SOUND FILES!", Start(NoSounds))
     End Sub
 
     <Fact>
