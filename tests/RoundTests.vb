@@ -4,6 +4,10 @@ Public Class RoundTests
         Return Game.Peds.Skip(1).ToList()
     End Function
 
+    Private Shared Function WoundEveryEnemyAndTick() As String()
+        Return Enumerable.Range(1, Enemies().Count).Select(Function(i) "health " & i & " 5").Concat({"tick"}).ToArray()
+    End Function
+
     <Fact>
     Public Sub KeyStartsARoundOfArmedEnemiesEachWithItsVehicle()
         Start()
@@ -81,7 +85,7 @@ Public Class RoundTests
         Start()
         Run("key F5", "tick")
         Dim count As Integer = Enemies().Count
-        Dim shown As String = Run(Enumerable.Range(1, count).Select(Function(i) "health " & i & " 5").Concat({"tick"}).ToArray())
+        Dim shown As String = Run(WoundEveryEnemyAndTick())
         Dim cash As Integer = Game.Player.Money
         Assert.Equal(0, (cash - 3000) Mod count)
         Assert.InRange((cash - 3000) \ count, 1000, 14999)
@@ -93,7 +97,7 @@ Public Class RoundTests
         For attempt As Integer = 1 To 10
             Start(NoSounds)
             Run("key F5")
-            Run(Enumerable.Range(1, Enemies().Count).Select(Function(i) "health " & i & " 5").Concat({"tick"}).ToArray())
+            Run(WoundEveryEnemyAndTick())
             Assert.NotEqual(0, Game.Player.Money)
         Next
     End Sub
