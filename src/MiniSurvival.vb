@@ -89,11 +89,11 @@ Public Class MiniSurvival
     ''' Writes the default into the settings when the entry is blank, so the entry exists afterward.
     ''' It then reads the key back with the same default.
     ''' </summary>
-    Private Function ReadIniKey(opt As String, cat As String, def As Keys) As Keys
-        If Settings.GetValueString(opt, cat, "") = "" Then
-            Settings.SetValue(opt, cat, def)
+    Private Function ReadIniKey(cat As String, opt As String, def As Keys) As Keys
+        If Settings.GetValueString(cat, opt, "") = "" Then
+            Settings.SetValue(cat, opt, def)
         End If
-        Dim k As Keys = Settings.GetValueKey(opt, cat, def)
+        Dim k As Keys = Settings.GetValueKey(cat, opt, def)
         Return k
     End Function
 
