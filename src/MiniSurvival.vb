@@ -79,8 +79,7 @@ Public Class MiniSurvival
     ''' Max is exclusive: GetRandom(1, 5) returns 1, 2, 3 or 4.
     ''' </summary>
     Function GetRandom(ByVal Min As Integer, ByVal Max As Integer) As Integer
-        Dim Generator As System.Random = New System.Random()
-        Return Generator.Next(Min, Max)
+        Return New System.Random().Next(Min, Max)
     End Function
 
     Dim modeKey As Keys
@@ -93,8 +92,7 @@ Public Class MiniSurvival
         If Settings.GetValueString(cat, opt, "") = "" Then
             Settings.SetValue(cat, opt, def)
         End If
-        Dim k As Keys = Settings.GetValueKey(cat, opt, def)
-        Return k
+        Return Settings.GetValueKey(cat, opt, def)
     End Function
 
     Public Sub New()
