@@ -52,11 +52,11 @@ Public Class MiniSurvival
     Dim missionRandom As Integer
     Dim weaponRandom As Integer
     ''' <summary>
-    ''' missionTotalCount holds the enemy total for the round, and missionTotalCount2 the kills
+    ''' missionTotalCount holds the enemy total for the round, and missionKillCount the kills
     ''' counted so far.
     ''' </summary>
     Dim missionTotalCount As Integer
-    Dim missionTotalCount2 As Integer
+    Dim missionKillCount As Integer
 
     ''' <summary>
     ''' True lets police respond normally. The ms_police console command toggles it.
@@ -484,9 +484,9 @@ Public Class MiniSurvival
                 ' Cleared before the 3-second wait so the kill is counted exactly once, even
                 ' though the ped still exists during the wait.
                 ped1_ok = False
-                ' Each counted kill moves missionTotalCount2 toward missionTotalCount. The
+                ' Each counted kill moves missionKillCount toward missionTotalCount. The
                 ' completion check below compares the two.
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped.Delete()
             Catch
@@ -503,7 +503,7 @@ Public Class MiniSurvival
                 ped2.Health -= 9
                 c.Deactivate()
                 ped2_ok = False
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped2.Delete()
             Catch
@@ -520,7 +520,7 @@ Public Class MiniSurvival
                 ped3.Health -= 9
                 c.Deactivate()
                 ped3_ok = False
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped3.Delete()
             Catch
@@ -537,7 +537,7 @@ Public Class MiniSurvival
                 ped4.Health -= 9
                 c.Deactivate()
                 ped4_ok = False
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped4.Delete()
             Catch
@@ -554,7 +554,7 @@ Public Class MiniSurvival
                 ped5.Health -= 9
                 c.Deactivate()
                 ped5_ok = False
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped5.Delete()
             Catch
@@ -571,7 +571,7 @@ Public Class MiniSurvival
                 ped6.Health -= 9
                 c.Deactivate()
                 ped6_ok = False
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped6.Delete()
             Catch
@@ -588,7 +588,7 @@ Public Class MiniSurvival
                 ped7.Health -= 9
                 c.Deactivate()
                 ped7_ok = False
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped7.Delete()
             Catch
@@ -605,7 +605,7 @@ Public Class MiniSurvival
                 ped8.Health -= 9
                 c.Deactivate()
                 ped8_ok = False
-                missionTotalCount2 += 1
+                missionKillCount += 1
                 Wait(3000)
                 ped8.Delete()
             Catch
@@ -629,7 +629,7 @@ Public Class MiniSurvival
                 ' Both counters go back to 0 before cleanup. With zero counts the completion check
                 ' cannot pay out for a lost round.
                 missionTotalCount = 0
-                missionTotalCount2 = 0
+                missionKillCount = 0
                 enemyStatus = 0
                 If Exists(ped) Then
                     ped.Delete()
@@ -661,7 +661,7 @@ Public Class MiniSurvival
 
         ' The round is complete when kills equal the enemy total. The non-zero tests keep it from
         ' firing while idle, when both are 0.
-        If missionTotalCount2 = missionTotalCount AndAlso missionTotalCount <> 0 AndAlso missionTotalCount2 <> 0 Then
+        If missionKillCount = missionTotalCount AndAlso missionTotalCount <> 0 AndAlso missionKillCount <> 0 Then
             Dim cash As Integer
             ' The upper bound is exclusive, so this yields 1 to 4, one per completion sound.
             Dim sound As Integer = GetRandom(1, 5)
@@ -687,7 +687,7 @@ Public Class MiniSurvival
             Player.Money += cash
             msg("$" & cash.ToString & " Awarded!", 3400)
             missionTotalCount = 0
-            missionTotalCount2 = 0
+            missionKillCount = 0
             ' Shows the success banner for 5 seconds. checkpoint1 stays true until after the wait.
             enemyStatus = 2
             Wait(5000)
@@ -760,7 +760,7 @@ Public Class MiniSurvival
                 SpawnEnemy(7, ped7, veh7, ped7_ok)
                 SpawnEnemy(8, ped8, veh8, ped8_ok)
                 missionTotalCount = missionRandom
-                missionTotalCount2 = 0
+                missionKillCount = 0
                 checkpoint1 = True
             End If
 
