@@ -21,7 +21,7 @@ Public Class MiniSurvival
     ''' <summary>
     ''' True while a round is running. It gates enemy control, the kill cams and the death check.
     ''' </summary>
-    Dim checkpoint1 As Boolean = False
+    Dim missionActive As Boolean = False
 
     Dim ped As Ped
     Dim veh As Vehicle
@@ -157,7 +157,7 @@ Public Class MiniSurvival
     Private Sub general_tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Tick
 
         ' START AREA
-        If checkpoint1 = True Then
+        If missionActive = True Then
 
             ' Set again on every active tick so the objective banner stays up while the round
             ' runs.
@@ -466,7 +466,7 @@ Public Class MiniSurvival
 
         ' Kill cam. It fires once per enemy when health drops under 10. The ped1_ok flag stops it
         ' from replaying on later ticks while the body still exists.
-        If Exists(ped) AndAlso checkpoint1 = True AndAlso ped.Health < 10 AndAlso ped1_ok = True Then
+        If Exists(ped) AndAlso missionActive = True AndAlso ped.Health < 10 AndAlso ped1_ok = True Then
             Try
                 ' Places the camera 2 units out along the enemy's facing and 1.4 up, looking back
                 ' at the enemy.
@@ -492,7 +492,7 @@ Public Class MiniSurvival
             Catch
             End Try
         End If
-        If Exists(ped2) AndAlso checkpoint1 = True AndAlso ped2.Health < 10 AndAlso ped2_ok = True Then
+        If Exists(ped2) AndAlso missionActive = True AndAlso ped2.Health < 10 AndAlso ped2_ok = True Then
             Try
                 c.Position = ped2.Position + ped2.Direction * 2 + Vector3.WorldUp * 1.4
                 c.LookAt(ped2.Position)
@@ -509,7 +509,7 @@ Public Class MiniSurvival
             Catch
             End Try
         End If
-        If Exists(ped3) AndAlso checkpoint1 = True AndAlso ped3.Health < 10 AndAlso ped3_ok = True Then
+        If Exists(ped3) AndAlso missionActive = True AndAlso ped3.Health < 10 AndAlso ped3_ok = True Then
             Try
                 c.Position = ped3.Position + ped3.Direction * 2 + Vector3.WorldUp * 1.4
                 c.LookAt(ped3.Position)
@@ -526,7 +526,7 @@ Public Class MiniSurvival
             Catch
             End Try
         End If
-        If Exists(ped4) AndAlso checkpoint1 = True AndAlso ped4.Health < 10 AndAlso ped4_ok = True Then
+        If Exists(ped4) AndAlso missionActive = True AndAlso ped4.Health < 10 AndAlso ped4_ok = True Then
             Try
                 c.Position = ped4.Position + ped4.Direction * 2 + Vector3.WorldUp * 1.4
                 c.LookAt(ped4.Position)
@@ -543,7 +543,7 @@ Public Class MiniSurvival
             Catch
             End Try
         End If
-        If Exists(ped5) AndAlso checkpoint1 = True AndAlso ped5.Health < 10 AndAlso ped5_ok = True Then
+        If Exists(ped5) AndAlso missionActive = True AndAlso ped5.Health < 10 AndAlso ped5_ok = True Then
             Try
                 c.Position = ped5.Position + ped5.Direction * 2 + Vector3.WorldUp * 1.4
                 c.LookAt(ped5.Position)
@@ -560,7 +560,7 @@ Public Class MiniSurvival
             Catch
             End Try
         End If
-        If Exists(ped6) AndAlso checkpoint1 = True AndAlso ped6.Health < 10 AndAlso ped6_ok = True Then
+        If Exists(ped6) AndAlso missionActive = True AndAlso ped6.Health < 10 AndAlso ped6_ok = True Then
             Try
                 c.Position = ped6.Position + ped6.Direction * 2 + Vector3.WorldUp * 1.4
                 c.LookAt(ped6.Position)
@@ -577,7 +577,7 @@ Public Class MiniSurvival
             Catch
             End Try
         End If
-        If Exists(ped7) AndAlso checkpoint1 = True AndAlso ped7.Health < 10 AndAlso ped7_ok = True Then
+        If Exists(ped7) AndAlso missionActive = True AndAlso ped7.Health < 10 AndAlso ped7_ok = True Then
             Try
                 c.Position = ped7.Position + ped7.Direction * 2 + Vector3.WorldUp * 1.4
                 c.LookAt(ped7.Position)
@@ -594,7 +594,7 @@ Public Class MiniSurvival
             Catch
             End Try
         End If
-        If Exists(ped8) AndAlso checkpoint1 = True AndAlso ped8.Health < 10 AndAlso ped8_ok = True Then
+        If Exists(ped8) AndAlso missionActive = True AndAlso ped8.Health < 10 AndAlso ped8_ok = True Then
             Try
                 c.Position = ped8.Position + ped8.Direction * 2 + Vector3.WorldUp * 1.4
                 c.LookAt(ped8.Position)
@@ -613,11 +613,11 @@ Public Class MiniSurvival
         End If
 
 
-        ' Death check. checkpoint1 is cleared first, so enemy control and kill cams stop on the
+        ' Death check. missionActive is cleared first, so enemy control and kill cams stop on the
         ' following ticks.
-        If Player.Character.Health < 5 AndAlso checkpoint1 = True Then
+        If Player.Character.Health < 5 AndAlso missionActive = True Then
             Try
-                checkpoint1 = False
+                missionActive = False
                 enemyStatus = 3
                 Try
                     failed1_sound.Play()
@@ -688,10 +688,10 @@ Public Class MiniSurvival
             msg("$" & cash.ToString & " Awarded!", 3400)
             missionTotalCount = 0
             missionKillCount = 0
-            ' Shows the success banner for 5 seconds. checkpoint1 stays true until after the wait.
+            ' Shows the success banner for 5 seconds. missionActive stays true until after the wait.
             enemyStatus = 2
             Wait(5000)
-            checkpoint1 = False
+            missionActive = False
             enemyStatus = 0
         End If
 
@@ -748,7 +748,7 @@ Public Class MiniSurvival
     Private Sub keyDown(ByVal sender As Object, ByVal e As GTA.KeyEventArgs) Handles MyBase.KeyDown
         Try
             ' Responds only to the configured key and only while no round is running.
-            If e.KeyCode = modeKey AndAlso checkpoint1 = False Then
+            If e.KeyCode = modeKey AndAlso missionActive = False Then
                 ' One to eight enemies: the upper bound is exclusive.
                 missionRandom = GetRandom(1, 9)
                 SpawnEnemy(1, ped, veh, ped1_ok)
@@ -761,7 +761,7 @@ Public Class MiniSurvival
                 SpawnEnemy(8, ped8, veh8, ped8_ok)
                 missionTotalCount = missionRandom
                 missionKillCount = 0
-                checkpoint1 = True
+                missionActive = True
             End If
 
         Catch
